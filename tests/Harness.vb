@@ -44,10 +44,16 @@ End Class
 
 Public Module UI
     ''' <summary>
-    ''' Raises a control's Click the way a mouse click does (a check box or radio button changes first).
+    ''' Clicks a control as the mouse does: a check box toggles, a radio button with AutoCheck is
+    ''' checked, then the Click handlers run. (Mono's RadioButton.OnClick would also check a button
+    ''' whose AutoCheck is off, which a real click doesn't.)
     ''' </summary>
     Public Sub Click(ByVal c As Control)
-        Invoke(c, "OnClick", EventArgs.Empty)
+        If TypeOf c Is CheckBox Then DirectCast(c, CheckBox).Checked = Not DirectCast(c, CheckBox).Checked
+        If TypeOf c Is RadioButton AndAlso DirectCast(c, RadioButton).AutoCheck Then DirectCast(c, RadioButton).Checked = True
+        Dim events As ComponentModel.EventHandlerList = GetType(ComponentModel.Component).GetProperty("Events", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(c)
+        Dim handlers As [Delegate] = events(GetType(Control).GetField("ClickEvent", BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing))
+        If handlers IsNot Nothing Then handlers.DynamicInvoke(c, EventArgs.Empty)
     End Sub
 
     ''' <summary>

@@ -37,7 +37,7 @@ Partial Public Class FS_Installer
         HandleEnables()
     End Sub
     Private Sub chkEVIs_Clicked(ByVal sender As Object, ByVal e As System.EventArgs) Handles rbEVI.Click, chkEVI.Click
-        If bInstalled_EVI Then
+        If Not bInstalled_EVI Then
             'EVI selection not possible
             If SkipCompatibility("EVI Shorelines") Then
                 If sender Is chkEVI And chkEVI.Checked Then
