@@ -324,6 +324,110 @@ Public Class InstallerTests
     End Sub
 
     <Fact>
+    Public Sub I7_Cyyj_UpdatesVictoriaPlus_ThenAStandaloneInstallRemovesItFromVictoriaPlus()
+        File.WriteAllText("Config.dat", "APP_NAME = CYYJ" & vbCrLf & "VERSION = 2011" & vbCrLf & "RELEASE = 1.0" & vbCrLf)
+        File.WriteAllText("Contents.txt", "Config.dat" & vbCrLf)
+        For Each sFile As String In {"CYYJ 2011 User Manual.pdf", "FSX/CYYJ/scenery/ADE_CYYJ_Custom.bgl", "FSX/CYYJ/texture/Apron.dds",
+                                     "FSX/Compatibility Files/Enable for VicPlus_FSX_wo_CYYJ/scenery/Fence.bgl", "VicPlus FSX Updates/Facility_CYWH.BGL",
+                                     "VicPlus FSX Updates/CCGS_Laurier_(Shoal Pt)_FSX.BGL", "VIVA Base/scenery/scenery_FSX/CYYJ-Viva.bgl",
+                                     "AI/Aircraft/VFC-Freeware-C172/C172/aircraft.cfg", "AI/VFC-Freeware-C172/C172/aircraft.cfg"}
+            MakeFile(Path.Combine(sArchive, sFile))
+        Next
+        Dim sVicPlus As String = sSim & "/FSAddon/VictoriaPlus/VicPlus Higher Priority/scenery/"
+        MakeFile(sVicPlus & "ADE_CYYJ_Custom.bgl")
+        Registry.CurrentUser.CreateSubKey(KEY_UNINSTALL & "VicPlusFSX_is1").SetValue("InstallLocation", sSim & "\")
+
+        Open()
+        Choose(form.rbFSX, form.rbUpdate_VicPlus)
+        Assert.Equal(sSim & "\FSAddon\VictoriaPlus", form.tbPath_Install.Text)
+        TypeAndLeave(form.tbPath_VIVA, sSim & "\Addon Scenery\VIVA")
+        form.chkVIVA.Checked = True
+        Click(form.btnInstall)
+        Assert.True(answers.Saw("Vic+ for FSX has been updated to CYYJ 2011."), String.Join("|", answers.Messages))
+        For Each sFile As String In {"ADE_CYYJ_Custom.bgl", "Fence.bgl", "Facility_CYWH.BGL"}
+            Assert.True(File.Exists(sVicPlus & sFile), sFile)
+        Next
+        Assert.True(File.Exists(sSim & "/Addon Scenery/VIVA/scenery/CYYJ-Viva.bgl"))
+
+        Reopen()
+        answers.Messages.Clear()
+        Choose(form.rbFSX, form.rbNew)
+        Assert.True(answers.Saw("Victoria+ FSX Ver. 7 - which may be updated to CYYJ (2011) - appears to be installed on this system."))
+        Click(form.btnInstall)
+        Assert.True(answers.Saw("CYYJ deleted from Victoria+ FSX"), String.Join("|", answers.Messages))
+        Assert.True(File.Exists(sSim & "/Addon Scenery/CYYJ 2011/CYYJ/scenery/ADE_CYYJ_Custom.bgl"))
+        Assert.False(File.Exists(sVicPlus & "ADE_CYYJ_Custom.bgl"))
+        Assert.True(File.Exists(sVicPlus & "CCGS_Laurier_(Shoal Pt)_FSX.BGL"))
+    End Sub
+
+    <Fact>
+    Public Sub SceneryLibrary_AddsNumberedEntries_FindsThemRelativeToTheSim_AndDeletesThem()
+        Open()
+        Choose(form.rbFSX, form.rbNew)
+        Dim Library = Function(sLocal As String, bCreate As Boolean, bDelete As Boolean) CInt(Invoke(form, "SceneryLibrary", sLocal, bCreate, "Title " & GetLastPathElementOf(sLocal), bDelete, True))
+        Dim sA As String = sSim & "\Addon Scenery\A"
+        Assert.Equal(0, Library(sA, False, False))
+        Assert.Equal(1, Library(sA, True, False))
+        Assert.Equal(1, Library(sSim & "\Addon Scenery\B", True, False))
+        Assert.Equal(1, Library(sA, False, False))
+        Assert.Equal(0, Library(sA & "\Sub", False, False))
+        Assert.Contains("[Area.002]" & vbCrLf & "Title=Title A" & vbCrLf & "Local=Addon Scenery\A" & vbCrLf & "Active=TRUE" & vbCrLf & "Required=FALSE" & vbCrLf & "Layer=2", SceneryCfg())
+        Assert.Contains("[Area.003]" & vbCrLf & "Title=Title B" & vbCrLf & "Local=Addon Scenery\B", SceneryCfg())
+        Assert.Equal(1, Library(sA, False, True))
+        Assert.DoesNotContain("Title A", SceneryCfg())
+        Assert.Contains("[Area.001]", SceneryCfg())
+        Assert.Contains("Title=Title B", SceneryCfg())
+        Assert.Equal(0, Library(sA, False, True))
+        Assert.Equal(-1, Library("", True, False))
+    End Sub
+
+    Private Shared Function GetLastPathElementOf(ByVal sPath As String) As String
+        Return sPath.Substring(sPath.LastIndexOf("\") + 1)
+    End Function
+
+    <Fact>
+    Public Sub GetInstallerItem_SplitsLabelAndValue()
+        Open()
+        Dim chk As New CheckBox
+        Assert.Equal("apron.bgl", Invoke(form, "GetInstallerItem", "SCENERY_1 = North apron | apron.bgl", chk))
+        Assert.Equal("North apron", chk.Text)
+        Assert.Equal("Docks.zip | X", Invoke(form, "GetInstallerItem", "SCENERY_2 = Docks | Docks.zip | X", chk))
+        Assert.Equal("Docks", chk.Text)
+        Assert.Equal("Ferries", Invoke(form, "GetInstallerItem", "SCENERY_3=Ferries", chk))
+        Assert.Equal("Ferries", chk.Text)
+        Assert.Equal("", Invoke(form, "GetInstallerItem", "SERVER =", Nothing))
+    End Sub
+
+    <Fact>
+    Public Sub IfForThisVersion_LimitsAnOptionToFs9OrFsx()
+        Open()
+        For Each bFSX As Boolean In {False, True}
+            form.rbFSX.Checked = bFSX
+            form.rbFS9.Checked = Not bFSX
+            Assert.Equal(bFSX, Invoke(form, "IfForThisVersion", "Docks | X"))
+            Assert.Equal(Not bFSX, Invoke(form, "IfForThisVersion", "Docks | 9"))
+            Assert.True(Invoke(form, "IfForThisVersion", "Docks"))
+            Assert.False(Invoke(form, "IfForThisVersion", ""))
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub OptionalItem_WildcardBgl_TakesTheSimVersionThenTheShortVersionThenNone()
+        Open()
+        Dim sScenery As String = NewFolder()
+        SetField(form, "sFolder_Main_Scenery", sScenery)
+        SetField(form, "sVer", "FSX")
+        For Each sName As String In {"Lights_FSX.bgl", "Lights_X.bgl", "Lights.bgl"}
+            File.WriteAllText(Path.Combine(sScenery, sName), "")
+            Assert.True(Invoke(form, "OptionalItem", "Lights*.bgl", False))
+            Assert.True(File.Exists(Path.Combine(sScenery, sName & ".xxx")), sName)
+        Next
+        Invoke(form, "OptionalItem", "Lights*.bgl", True)
+        Assert.True(File.Exists(Path.Combine(sScenery, "Lights.bgl")))
+        Assert.False(Invoke(form, "OptionalItem", "", True))
+    End Sub
+
+    <Fact>
     Public Sub I8_CloseWithDeleteTemporaryFiles_DeletesTheArchiveItems()
         Dim sOut As String = RunChild(sArchive, "FSInstaller.exe", "check:chkDelTemp", "close")
         Assert.DoesNotContain("MSG:", sOut)
