@@ -11,6 +11,10 @@ Public Class Answerer
 
     Public ReadOnly Messages As New List(Of String)
     Public Answer As Func(Of String, DialogResult) = Function(s) DialogResult.Yes
+    ''' <summary>
+    ''' When set, a modal window that is not a message box is handed to it instead.
+    ''' </summary>
+    Public Dialog As Action(Of Form)
     Private WithEvents tmr As New Timer With {.Interval = 50}
 
     Public Sub New()
@@ -21,6 +25,10 @@ Public Class Answerer
         For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
             If f.Modal AndAlso Not f.IsDisposed AndAlso f.DialogResult = DialogResult.None Then
                 Dim fi As FieldInfo = f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
+                If fi Is Nothing AndAlso Dialog IsNot Nothing Then
+                    Dialog(f)
+                    Continue For
+                End If
                 Dim sText As String = If(fi IsNot Nothing, CStr(fi.GetValue(f)), AllText(f))
                 Messages.Add(sText)
                 f.DialogResult = Answer(sText)

@@ -373,7 +373,6 @@ Public Class MipmapManager
                             ' GetSaveFormat returns 0 for any format it cannot write. A nonzero
                             ' Integer is True here.
                             If nFormat Then 'New image file
-                                nCnt += 1
                                 fMipmaps = rbMipmaps_Yes.Checked
                                 ' Dither is used only when mipmaps are added, which matches
                                 ' EnableControls disabling the box otherwise.

@@ -54,7 +54,7 @@ Public Module MWGFX
 
     ''' <summary>
     ''' An open-file dialog for .bmp and .dds files. The chosen path goes into sb with "\"
-    ''' separators; on Cancel sb keeps what it held.
+    ''' separators after its root; on Cancel sb keeps what it held.
     ''' </summary>
     Public Sub MWOpenImageDialog(ByVal sFolder As String, ByVal sb As StringBuilder)
         Using dlg As New Windows.Forms.OpenFileDialog
@@ -62,7 +62,7 @@ Public Module MWGFX
             dlg.InitialDirectory = sFolder
             If dlg.ShowDialog() = Windows.Forms.DialogResult.OK Then
                 sb.Length = 0
-                sb.Append(dlg.FileName.Replace("/", "\"))
+                sb.Append(dlg.FileName.Substring(0, 1) & dlg.FileName.Substring(1).Replace("/", "\"))
             End If
         End Using
     End Sub

@@ -1,0 +1,167 @@
+Imports BCnEncoder.Encoder
+Imports BCnEncoder.Shared
+Imports Manager = Mipmap_Manager.MipmapManager
+
+''' <summary>
+''' Mipmap Manager's jobs, run through its window as the program shows it, on images the tests make.
+''' </summary>
+Public Class MipmapTests
+    Implements IDisposable
+
+    Private ReadOnly sBin As String = AppDomain.CurrentDomain.BaseDirectory.TrimEnd("/"c)
+    Private ReadOnly sIni As String = Path.Combine(sBin, "Mipmap Manager.ini")
+    Private ReadOnly sSource As String = NewFolder()
+    Private ReadOnly sSave As String = Path.Combine(NewFolder(), "Save")
+    Private ReadOnly answers As New Answerer
+    Private form As Manager
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        If form IsNot Nothing AndAlso Not form.IsDisposed Then form.Close()
+        answers.Dispose()
+        File.Delete(sIni)
+    End Sub
+
+    Private Function Open(Optional ByVal sSourcePath As String = Nothing, Optional ByVal sSavePath As String = Nothing) As Manager
+        File.Delete(sIni)
+        If sSourcePath IsNot Nothing Then File.WriteAllLines(sIni, {"Source path=" & sSourcePath, "Save path=" & sSavePath})
+        form = Global.Mipmap_Manager.My.MyProject.Forms.MipmapManager
+        form.Show()
+        WaitFor(Function() form.Visible)
+        Return form
+    End Function
+
+#Region "Test images"
+    ''' <summary>
+    ''' A BMP of 8 (grey palette), 16 (565), 24 or 32 bits with a colour gradient.
+    ''' </summary>
+    Private Shared Sub MakeBmp(ByVal sPath As String, ByVal nBits As Integer, Optional ByVal nSize As Integer = 8)
+        Dim nStride As Integer = ((nSize * nBits + 31) \ 32) * 4
+        Dim nOffset As Integer = 54 + If(nBits = 8, 1024, If(nBits = 16, 12, 0))
+        Dim data(nOffset + nStride * nSize - 1) As Byte
+        data(0) = AscW("B"c) : data(1) = AscW("M"c)
+        BitConverter.GetBytes(data.Length).CopyTo(data, 2)
+        BitConverter.GetBytes(nOffset).CopyTo(data, 10)
+        For Each field As Integer() In {({14, 40}), ({18, nSize}), ({22, nSize}), ({26, 1 + (nBits << 16)}), ({30, If(nBits = 16, 3, 0)})}
+            BitConverter.GetBytes(field(1)).CopyTo(data, field(0))
+        Next
+        If nBits = 16 Then
+            BitConverter.GetBytes(&HF800).CopyTo(data, 54) : BitConverter.GetBytes(&H7E0).CopyTo(data, 58) : BitConverter.GetBytes(&H1F).CopyTo(data, 62)
+        End If
+        For i As Integer = 0 To If(nBits = 8, 255, -1)
+            data(54 + 4 * i) = CByte(i) : data(55 + 4 * i) = CByte(i) : data(56 + 4 * i) = CByte(i)
+        Next
+        For y As Integer = 0 To nSize - 1
+            For x As Integer = 0 To nSize - 1
+                Dim nAt As Integer = nOffset + y * nStride + x * nBits \ 8
+                Dim nValue As Integer = (x * 255 \ nSize) Or ((y * 255 \ nSize) << 8) Or (128 << 16) Or (255 << 24)
+                If nBits = 16 Then nValue = ((x * 31 \ nSize) << 11) Or ((y * 63 \ nSize) << 5) Or 16
+                If nBits = 8 Then nValue = (x + y) * 255 \ (2 * nSize)
+                Array.Copy(BitConverter.GetBytes(nValue), 0, data, nAt, Math.Max(1, nBits \ 8))
+            Next
+        Next
+        File.WriteAllBytes(sPath, data)
+    End Sub
+
+    ''' <summary>
+    ''' A DDS in DXT1 or DXT5, with a full mipmap chain or none.
+    ''' </summary>
+    Private Shared Sub MakeDds(ByVal sPath As String, ByVal format As CompressionFormat, ByVal bMipmaps As Boolean)
+        Dim encoder As New BcEncoder(format)
+        encoder.OutputOptions.GenerateMipMaps = bMipmaps
+        encoder.OutputOptions.FileFormat = OutputFileFormat.Dds
+        Dim pixels(16 * 16 - 1) As ColorRgba32
+        For i As Integer = 0 To pixels.Length - 1
+            pixels(i) = New ColorRgba32(CByte(i Mod 256), CByte(i \ 16 * 16), 60, 255)
+        Next
+        Using fs As FileStream = File.Create(sPath)
+            encoder.EncodeToStream(New CommunityToolkit.HighPerformance.ReadOnlyMemory2D(Of ColorRgba32)(pixels, 16, 16), fs)
+        End Using
+    End Sub
+
+    Private Sub MakeTextures()
+        Directory.CreateDirectory(Path.Combine(sSource, "Sub"))
+        MakeBmp(Path.Combine(sSource, "grey.bmp"), 8)
+        MakeBmp(Path.Combine(sSource, "r565.bmp"), 16)
+        MakeBmp(Path.Combine(sSource, "rgb.bmp"), 24)
+        MakeBmp(Path.Combine(sSource, "Sub", "rgba.bmp"), 32)
+        MakeDds(Path.Combine(sSource, "Sub", "dxt1.dds"), CompressionFormat.Bc1, False)
+        MakeDds(Path.Combine(sSource, "dxt5.dds"), CompressionFormat.Bc3, True)
+    End Sub
+#End Region
+
+    ''' <summary>
+    ''' Runs List Files on sFolder and returns the listing's lines for the files.
+    ''' </summary>
+    Private Function ListFiles(ByVal sFolder As String) As String()
+        form.tbPath_Source.Text = sFolder
+        form.chkSubDir.Checked = True
+        Dim sList As String = Path.Combine(sBin, "Work", "FileList.txt")
+        File.Delete(sList)
+        Click(form.btnListFiles)
+        Return File.ReadAllLines(sList).Skip(2).ToArray()
+    End Function
+
+    <Fact>
+    Public Sub M1_FoldersComeBackFromTheIniFile_AndAreWrittenBackOnClose()
+        Open(sSource, sSave)
+        Assert.Equal(sSource, form.tbPath_Source.Text)
+        Assert.Equal(sSave, form.tbPath_Save.Text)
+        Assert.True(form.btnListFiles.Enabled And form.btnGo.Enabled)
+        form.tbPath_Save.Text = sSource
+        form.Close()
+        Assert.Equal({"Source path=" & sSource, "Save path=" & sSource}, File.ReadAllLines(sIni))
+
+        Open()
+        Assert.False(form.btnListFiles.Enabled Or form.btnGo.Enabled)
+        form.tbPath_Source.Text = sSource
+        Assert.True(form.btnListFiles.Enabled)
+        Assert.False(form.btnGo.Enabled)
+        Click(form.chkUpdate)
+        Assert.True(form.btnGo.Enabled)
+    End Sub
+
+    <Fact>
+    Public Sub M2_MaskSelectAndSubFolders()
+        MakeTextures()
+        Open()
+        TypeAndLeave(form.tbMask, "tree")
+        Assert.Equal("tree.*", GetField(form, "sMask"))
+        form.tbPath_Source.Text = Path.Combine(sSource, "Sub")
+        Assert.False(form.chkSubDir.Enabled)
+        form.tbPath_Source.Text = sSource
+        Assert.True(form.chkSubDir.Enabled)
+        form.tbPath_Source.Text = Path.Combine(sSource, "Sub")
+        Dim sChosen As String = Path.Combine(sSource, "Sub", "dxt1.dds")
+        answers.Dialog = Sub(dlg)
+                             answers.Dialog = Nothing
+                             dlg.BeginInvoke(Sub()
+                                                 dlg.Controls.OfType(Of ComboBox)().Last(Function(c) c.GetType() Is GetType(ComboBox)).Text = Path.GetFileName(sChosen)
+                                                 dlg.Controls.OfType(Of Button)().First(Function(b) b.Text = "Open").PerformClick()
+                                             End Sub)
+                         End Sub
+        Click(form.btnFileName)
+        Assert.Equal("dxt1.dds", form.tbMask.Text)
+        Assert.Equal("/" & (sSource & "/Sub").Substring(1).Replace("/", "\"), form.tbPath_Source.Text)
+        Assert.Equal({"DXT1    16 x 16      - dxt1.dds"}, ListFiles(form.tbPath_Source.Text).Select(Function(s) s.Trim()))
+    End Sub
+
+    <Fact>
+    Public Sub M3_ListFiles_ListsFormatMipmapsAndSize()
+        MakeTextures()
+        File.WriteAllText(Path.Combine(sSource, "broken.bmp"), "not an image")
+        File.WriteAllText(Path.Combine(sSource, "notes.txt"), "")
+        Open()
+        Dim lines As String() = ListFiles(sSource)
+        Assert.Equal(7, lines.Length)
+        For Each sLine As String In {"  8-bit   8 x 8        - grey.bmp", "  565     8 x 8        - r565.bmp", "  24-bit  8 x 8        - rgb.bmp",
+                                     "* DXT5    16 x 16      - dxt5.dds", "  32-bit  8 x 8        - Sub\rgba.bmp", "  DXT1    16 x 16      - Sub\dxt1.dds",
+                                     "Unable to load file - broken.bmp"}
+            Assert.Contains(sLine, lines)
+        Next
+        Directory.CreateDirectory(Path.Combine(sSource, "Empty"))
+        answers.Messages.Clear()
+        form.tbPath_Source.Text = Path.Combine(sSource, "Empty")
+        Click(form.btnListFiles)
+        Assert.Equal({"No files in folder(s)."}, answers.Messages)
+    End Sub
+End Class
