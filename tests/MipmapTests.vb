@@ -164,4 +164,108 @@ Public Class MipmapTests
         Click(form.btnListFiles)
         Assert.Equal({"No files in folder(s)."}, answers.Messages)
     End Sub
+    <Fact>
+    Public Sub M4_AddMipmapsIntoANewSaveFolder_ThenDeleteThemInPlace()
+        MakeTextures()
+        File.WriteAllText(Path.Combine(sSource, "broken.bmp"), "not an image")
+        Open(sSource, sSave)
+        form.chkSubDir.Checked = True
+        Click(form.btnGo)
+        Assert.Equal({"Save folder does not exist.  Do you want to create it?", "All files processed."}, answers.Messages)
+        Dim lines As String() = ListFiles(sSave)
+        Assert.Equal(6, lines.Length)
+        For Each sLine As String In {"* 8-bit   8 x 8        - grey.bmp", "* 565     8 x 8        - r565.bmp", "* 24-bit  8 x 8        - rgb.bmp",
+                                     "* DXT5    16 x 16      - dxt5.dds", "* 32-bit  8 x 8        - Sub\rgba.bmp", "* DXT1    16 x 16      - Sub\dxt1.dds"}
+            Assert.Contains(sLine, lines)
+        Next
+
+        Click(form.chkUpdate)
+        Click(form.rbMipmaps_No)
+        answers.Messages.Clear()
+        Click(form.btnGo)
+        Assert.Contains("All files processed.", answers.Messages)
+        lines = ListFiles(sSave)
+        Assert.Equal(6, lines.Length)
+        Assert.All(lines, Sub(sLine) Assert.StartsWith("  ", sLine))
+    End Sub
+
+    <Fact>
+    Public Sub M4_AnUnwritableTargetIsReported_AndAbortStopsAfterTheCurrentFile()
+        MakeTextures()
+        Directory.CreateDirectory(Path.Combine(sSave, "rgb.bmp"))
+        File.Delete(Path.Combine(sBin, "Report.txt"))
+        Open(sSource, sSave)
+        Try
+            Click(form.btnGo)
+        Catch ex As Reflection.TargetInvocationException
+            ' Opening the report with the shell fails here, and Go_Clicked doesn't catch it.
+        End Try
+        Assert.Contains("rgb.bmp - Processing error (Create extended BMP)", File.ReadAllText(Path.Combine(sBin, "Report.txt")))
+        Assert.True(File.Exists(Path.Combine(sSave, "grey.bmp")))
+
+        Directory.Delete(sSave, True)
+        Directory.CreateDirectory(sSave)
+        answers.Messages.Clear()
+        Using tmrAbort As New Timer With {.Interval = 1}
+            AddHandler tmrAbort.Tick, Sub()
+                                          For Each pb As Mipmap_Manager.ProgressBar In Application.OpenForms.OfType(Of Mipmap_Manager.ProgressBar)().ToList()
+                                              Click(pb.btnAbort)
+                                          Next
+                                      End Sub
+            tmrAbort.Start()
+            Click(form.btnGo)
+        End Using
+        Dim nWritten As Integer = Directory.GetFiles(sSave).Length
+        Assert.InRange(nWritten, 1, 3)
+        Assert.Equal({nWritten & " files processed. Aborted"}, answers.Messages)
+    End Sub
+
+    <Fact>
+    Public Sub GetFileFormat_ReadsTheLoadersCommentAndTheMipmapMarks()
+        Open()
+        Dim sFolder As String = NewFolder()
+        Dim dds(127) As Byte, ddsMip(127) As Byte, bmp(299) As Byte, bmpMip(299) As Byte
+        BitConverter.GetBytes(1).CopyTo(dds, 28)
+        BitConverter.GetBytes(9).CopyTo(ddsMip, 28)
+        For Each data As Byte() In {bmp, bmpMip}
+            BitConverter.GetBytes(280).CopyTo(data, 10)
+            BitConverter.GetBytes(40).CopyTo(data, 14)
+        Next
+        Text.Encoding.ASCII.GetBytes("FS70").CopyTo(bmpMip, 100)
+        BitConverter.GetBytes(8).CopyTo(bmpMip, 114)
+        Dim files As New Dictionary(Of String, Byte()) From {{"plain.bmp", bmp}, {"mip.bmp", bmpMip}, {"plain.dds", dds}, {"mip.dds", ddsMip}, {"x.tga", dds}}
+        For Each kv In files
+            File.WriteAllBytes(Path.Combine(sFolder, kv.Key), kv.Value)
+        Next
+        For Each c As String() In {({"BMP 24 bit", "plain.bmp", "24", "False"}), ({"BMP 256 Colours", "mip.bmp", "8", "True"}),
+                                   ({"BMP 16 bit (565)", "plain.bmp", "565", "False"}), ({"BMP 16 bit (4444)", "mip.bmp", "4444", "True"}),
+                                   ({"DDS DXT5", "mip.dds", "DXT5", "True"}), ({"DDS 32 bit", "plain.dds", "32", "False"}),
+                                   ({"PNG 24 bit", "plain.bmp", "", "False"}), ({"DDS DXT1", "x.tga", "TGA", "False"})}
+            Dim p As New MW_DLL.Pic With {.Width = 4, .Height = 2}
+            For i As Integer = 0 To p.Comment.Length - 1
+                p.Comment(i) = If(i < c(0).Length, c(0)(i), " "c)
+            Next
+            Dim args As Object() = {Path.Combine(sFolder, c(1)), p, "", False, 0, 0}
+            Invoke(form, "GetFileFormat", args)
+            Assert.Equal({c(2), c(3), "2", "4"}, {CStr(args(2)), CStr(args(3)), CStr(args(4)), CStr(args(5))})
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub GetSaveFormat_MapsEachFormatItCanWrite()
+        Open()
+        For Each c As Object() In {({"8", 20}), ({"24", 18}), ({"32", 17}), ({"dxt1", 11}), ({"DXT3", 12}), ({"Dxt5", 13}),
+                                   ({"444", 14}), ({"4444", 14}), ({"1555", 15}), ({"565", 16}), ({"16", 0}), ({"555", 0})}
+            Assert.Equal(c(1), Invoke(form, "GetSaveFormat", c(0)))
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub GetIniVar_TakesTheFirstKeyFollowedByEquals()
+        Open()
+        Dim ini As New List(Of String) From {"Source pathname=x", "SOURCE PATH = C:\Tex ", "Source path=second", "Save path="}
+        Assert.Equal("C:\Tex", form.GetIniVar("Source path", ini))
+        Assert.Equal("", form.GetIniVar("Save path", ini))
+        Assert.Equal("", form.GetIniVar("Other", ini))
+    End Sub
 End Class

@@ -132,7 +132,7 @@ Friend Class Image
         Dim half As New Image(Math.Max(1, Width \ 2), Math.Max(1, Height \ 2))
         For y As Integer = 0 To half.Height - 1
             For x As Integer = 0 To half.Width - 1
-                Dim r, g, b, a As Integer
+                Dim r As Integer = 0, g As Integer = 0, b As Integer = 0, a As Integer = 0
                 For Each c As ColorRgba32 In {Pixel(2 * x, 2 * y), Pixel(2 * x + 1, 2 * y), Pixel(2 * x, 2 * y + 1), Pixel(2 * x + 1, 2 * y + 1)}
                     r += c.r : g += c.g : b += c.b : a += c.a
                 Next
