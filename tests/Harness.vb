@@ -121,8 +121,9 @@ Public Module UI
             File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, sFile), Path.Combine(sFolder, sFile), True)
         Next
         Dim psi As New ProcessStartInfo("mono", """" & Path.Combine(sFolder, "Tests.exe") & """ " & sExe & " " & String.Join(" ", steps)) With {
-            .WorkingDirectory = sFolder, .UseShellExecute = False, .RedirectStandardOutput = True}
+            .WorkingDirectory = sFolder, .UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True}
         Using p As Process = Process.Start(psi)
+            p.BeginErrorReadLine()          ' Mono may print a finalizer error as the program ends; only stdout is read
             Dim sOut As String = p.StandardOutput.ReadToEnd()
             p.WaitForExit(60000)
             Return sOut
