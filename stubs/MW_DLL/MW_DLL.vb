@@ -290,16 +290,24 @@ Friend Class Image
         Return "(555)"
     End Function
 
+    ''' <summary>
+    ''' The position of a (non-zero) mask's lowest bit.
+    ''' </summary>
+    Private Shared Function MaskShift(ByVal nMask As UInteger) As Integer
+        Dim nShift As Integer = 0
+        Do While ((nMask >> nShift) And 1UI) = 0
+            nShift += 1
+        Loop
+        Return nShift
+    End Function
+
     Private Shared Function Unpack(ByVal nValue As UInteger, ByVal masks As UInteger()) As ColorRgba32
         Dim c(3) As Byte
         For i As Integer = 0 To 3
             If masks(i) = 0 Then
                 c(i) = 255
             Else
-                Dim nShift As Integer = 0
-                Do While ((masks(i) >> nShift) And 1UI) = 0
-                    nShift += 1
-                Loop
+                Dim nShift As Integer = MaskShift(masks(i))
                 Dim nMax As UInteger = masks(i) >> nShift
                 c(i) = CByte(((nValue And masks(i)) >> nShift) * 255UI \ nMax)
             End If
@@ -376,10 +384,7 @@ Friend Class Image
         Dim channels As Byte() = {c.r, c.g, c.b, c.a}
         For i As Integer = 0 To 3
             If masks(i) <> 0 Then
-                Dim nShift As Integer = 0
-                Do While ((masks(i) >> nShift) And 1UI) = 0
-                    nShift += 1
-                Loop
+                Dim nShift As Integer = MaskShift(masks(i))
                 Dim nMax As UInteger = masks(i) >> nShift
                 Dim nLevel As UInteger = CUInt(Math.Min(nMax, Math.Floor(channels(i) * nMax / 255.0 + If(nMax = 255, 0.5, dThreshold))))
                 nValue = nValue Or (nLevel << nShift)
