@@ -206,18 +206,13 @@ Public Class MipmapTests
         Directory.Delete(sSave, True)
         Directory.CreateDirectory(sSave)
         answers.Messages.Clear()
-        Using tmrAbort As New Timer With {.Interval = 1}
-            AddHandler tmrAbort.Tick, Sub()
-                                          For Each pb As Mipmap_Manager.ProgressBar In Application.OpenForms.OfType(Of Mipmap_Manager.ProgressBar)().ToList()
-                                              Click(pb.btnAbort)
-                                          Next
-                                      End Sub
-            tmrAbort.Start()
-            Click(form.btnGo)
-        End Using
-        Dim nWritten As Integer = Directory.GetFiles(sSave).Length
-        Assert.InRange(nWritten, 1, 3)
-        Assert.Equal({nWritten & " files processed. Aborted"}, answers.Messages)
+        ' The run's progress window is the default instance made here; Abort is clicked as Show()
+        ' raises VisibleChanged, after Go_Clicked has cleared bAbort, so the run stops after its first file.
+        Dim pb As Mipmap_Manager.ProgressBar = Global.Mipmap_Manager.My.MyProject.Forms.ProgressBar
+        AddHandler pb.VisibleChanged, Sub() If pb.Visible Then Click(pb.btnAbort)
+        Click(form.btnGo)
+        Assert.Single(Directory.GetFiles(sSave, "*", SearchOption.AllDirectories))
+        Assert.Equal({"1 files processed. Aborted"}, answers.Messages)
     End Sub
 
     <Fact>
