@@ -181,9 +181,11 @@ Public Class MipmapTests
 
         Click(form.chkUpdate)
         Click(form.rbMipmaps_No)
+        form.tbPath_Save.Text = ""
         answers.Messages.Clear()
+        answers.Answer = Function(s) DialogResult.Cancel
         Click(form.btnGo)
-        Assert.Contains("All files processed.", answers.Messages)
+        Assert.Equal({"All files processed."}, answers.Messages)
         lines = ListFiles(sSave)
         Assert.Equal(6, lines.Length)
         Assert.All(lines, Sub(sLine) Assert.StartsWith("  ", sLine))
@@ -235,12 +237,12 @@ Public Class MipmapTests
         For Each c As String() In {({"BMP 24 bit", "plain.bmp", "24", "False"}), ({"BMP 256 Colours", "mip.bmp", "8", "True"}),
                                    ({"BMP 16 bit (565)", "plain.bmp", "565", "False"}), ({"BMP 16 bit (4444)", "mip.bmp", "4444", "True"}),
                                    ({"DDS DXT5", "mip.dds", "DXT5", "True"}), ({"DDS 32 bit", "plain.dds", "32", "False"}),
-                                   ({"PNG 24 bit", "plain.bmp", "", "False"}), ({"DDS DXT1", "x.tga", "TGA", "False"})}
+                                   ({"PNG 24 bit", "plain.bmp", "", "False"}), ({"BMP 2 Colours", "plain.bmp", "", "False"}), ({"DDS DXT1", "x.tga", "TGA", "False"})}
             Dim p As New MW_DLL.Pic With {.Width = 4, .Height = 2}
             For i As Integer = 0 To p.Comment.Length - 1
                 p.Comment(i) = If(i < c(0).Length, c(0)(i), " "c)
             Next
-            Dim args As Object() = {Path.Combine(sFolder, c(1)), p, "", False, 0, 0}
+            Dim args As Object() = {Path.Combine(sFolder, c(1)), p, "DXT3", False, 0, 0}
             Invoke(form, "GetFileFormat", args)
             Assert.Equal({c(2), c(3), "2", "4"}, {CStr(args(2)), CStr(args(3)), CStr(args(4)), CStr(args(5))})
         Next
@@ -253,6 +255,19 @@ Public Class MipmapTests
                                    ({"444", 14}), ({"4444", 14}), ({"1555", 15}), ({"565", 16}), ({"16", 0}), ({"555", 0})}
             Assert.Equal(c(1), Invoke(form, "GetSaveFormat", c(0)))
         Next
+    End Sub
+
+    <Fact>
+    Public Sub Utilities_ReadAValue_JoinAList_AndStopAtTheNullOfAText()
+        Assert.Equal("C:\Tex", Mipmap_Manager.Utilities.GetStringValue("Path = C:\Tex", False))
+        Assert.Equal(12.5, Mipmap_Manager.Utilities.GetNumericValue("Size = 12.5", False))
+        Assert.Equal("abc", Mipmap_Manager.Utilities.GetStringValue("Name = ""abc"" x", True))
+        Dim sMsg As String = "Done."
+        Mipmap_Manager.Utilities.AddListToString(New List(Of String), sMsg)
+        Assert.Equal("Done.", sMsg)
+        Mipmap_Manager.Utilities.AddListToString(New List(Of String) From {"a", "b"}, sMsg)
+        Assert.Equal("Done.a" & vbCrLf & "b", sMsg)
+        Assert.Equal("BMP", Mipmap_Manager.Utilities.GetStringFromChars({"B"c, "M"c, "P"c, ChrW(0), ChrW(0)}, 0, 5))
     End Sub
 
     <Fact>

@@ -192,7 +192,7 @@ Public Class MipmapManager
 
         Try
             For Each s_file In My.Computer.FileSystem.GetFiles(sFolder_Source, objSearchOption, sMask)
-                If s_file.EndsWith(".bmp", StringComparison.OrdinalIgnoreCase) Or s_file.EndsWith(".dds", StringComparison.OrdinalIgnoreCase) And GetLastPathElement(s_file).IndexOf("Fresnel", StringComparison.OrdinalIgnoreCase) < 0 Then
+                If (s_file.EndsWith(".bmp", StringComparison.OrdinalIgnoreCase) Or s_file.EndsWith(".dds", StringComparison.OrdinalIgnoreCase)) And GetLastPathElement(s_file).IndexOf("Fresnel", StringComparison.OrdinalIgnoreCase) < 0 Then
                     ' The + 1 drops the separator after the source folder, e.g. C:\Tex\a\b.dds
                     ' gives "a\b.dds".
                     sRelative = s_file.Substring(sFolder_Source.Length + 1)
@@ -307,8 +307,9 @@ Public Class MipmapManager
 
         'Set up cycle *******************************************
         If FolderExists(sFolder_Source, True) Then
-            ' The prompt repeats until the folder exists or the user cancels.
-            Do While Not FolderExists(sFolder_Save, False)
+            ' The prompt repeats until the folder exists or the user cancels. An in-place update
+            ' needs no save folder.
+            Do While Not chkUpdate.Checked AndAlso Not FolderExists(sFolder_Save, False)
                 If MsgBox("Save folder does not exist.  Do you want to create it?", MsgBoxStyle.OkCancel) = MsgBoxResult.Cancel Then Exit Sub
                 CreateFolder(sFolder_Save)
             Loop
@@ -404,7 +405,7 @@ Public Class MipmapManager
                                 If Not FileExists(sFile_Target, False) Then
                                     CopyFile(sFolder_Backup, sFile_Target, False) 'File didn't exist after processing, so copy it back again
                                 Else
-                                    If sFile_Target.EndsWith(".bmp") And sError.StartsWith("Error in dll") Then 'sError begins with 'Error in dll: Source file is a bmp'
+                                    If sFile_Target.EndsWith(".bmp") And sError <> "" Then 'The BMP compressor may report an error although it wrote the file
                                         sError = ""
                                     End If
                                 End If
@@ -416,6 +417,7 @@ Public Class MipmapManager
                                 End If
                             Else
                                 sError = GenericErrorMessage("Unrecognized source file format") 'We had a source file, but this application didn't recognise the format
+                                sMessage += s_file.Substring(sFolder_Source.Length + 1) + " - " + sError + vbNewLine
                             End If
                         End If
                     End If
@@ -499,6 +501,8 @@ Public Class MipmapManager
                         a = s.IndexOf("256 Colours")
                         If a > 0 Then
                             sFormat = "8"
+                        Else
+                            sFormat = ""
                         End If
                     End If
                 End If
@@ -514,18 +518,18 @@ Public Class MipmapManager
                         If n > 256 Then
                             ReDim data(n)
                             ReadDataFile(file, data, 0, n)
-                            ' Offset 14 of a BMP holds the info-header size, so a is where that
-                            ' header ends. The search below runs from there up to the pixel data.
-                            a = 14 + BitConverter.ToInt32(data, 14)
-                            For i As Integer = a To BitConverter.ToInt32(data, 10) - 4
-                                ' The "FS70" marker is searched only in the bytes between the info
-                                ' header and the pixel data. The Int32 14 bytes after the marker
-                                ' decides the mipmap state.
-                                If Chr(data(i)) = "F" AndAlso Chr(data(i + 1)) = "S" AndAlso Chr(data(i + 2)) = "7" AndAlso Chr(data(i + 3)) = "0" Then
-                                    bMipmaps = BitConverter.ToInt32(data, i + 14) > 0
-                                End If
-                            Next i
                         End If
+                        ' Offset 14 of a BMP holds the info-header size, so a is where that
+                        ' header ends. The search below runs from there up to the pixel data.
+                        a = 14 + BitConverter.ToInt32(data, 14)
+                        For i As Integer = a To BitConverter.ToInt32(data, 10) - 4
+                            ' The "FS70" marker is searched only in the bytes between the info
+                            ' header and the pixel data. The Int32 14 bytes after the marker
+                            ' decides the mipmap state.
+                            If Chr(data(i)) = "F" AndAlso Chr(data(i + 1)) = "S" AndAlso Chr(data(i + 2)) = "7" AndAlso Chr(data(i + 3)) = "0" Then
+                                bMipmaps = BitConverter.ToInt32(data, i + 14) > 0
+                            End If
+                        Next i
                     Else
                         ' In a DDS file, offset 28 is the mipmap count (4-byte magic plus 24
                         ' header bytes). A count of 1 means only the base image, so mipmaps need

@@ -64,6 +64,9 @@ Module Utilities
             If iIndex >= 0 Then
                 sFileType = (sFName & " ").Substring(iIndex + 1).Trim
                 If sFileName IsNot Nothing Then sFileName = sFName.Substring(0, iIndex)
+            Else
+                sFileType = ""
+                If sFileName IsNot Nothing Then sFileName = sFName
             End If
         Else
             sFileType = ""
@@ -592,6 +595,7 @@ Module Utilities
 
     'Convert a list to strings
     Friend Sub AddListToString(ByRef list As List(Of String), ByRef sMsg As String)
+        If list.Count = 0 Then Exit Sub
         For Each sItem As String In list
             sMsg &= sItem & vbCrLf
         Next
@@ -701,9 +705,9 @@ Module Utilities
                 ' The appended quote guarantees a closing quote. For example, "\"abc\" x" gives
                 ' index 1 and index2 4, so "abc".
                 index2 = (sLine & """").Substring(1).IndexOf("""") + 1
+            Else
+                index2 = sLine.Length
             End If
-        Else
-            index2 = sLine.Length
         End If
         If index >= 0 And index2 > index Then Return sLine.Substring(index, index2 - index).Trim
         Return ""
@@ -904,7 +908,7 @@ Module Utilities
         GetStringFromChars = ""
         For i As Integer = iChr To UBound(aChar)
             ' A negative nChr never reaches zero, so copying runs to the end of the array.
-            If aChar(i) = "" Or nChr = 0 Then Exit For
+            If aChar(i) = vbNullChar Or nChr = 0 Then Exit For
             GetStringFromChars &= aChar(i)
             nChr -= 1
         Next
