@@ -98,6 +98,9 @@ Public Class InstallerTests
         Assert.False(form.chkOptionalScenery_2.Visible)
         Assert.Equal({"Apron vehicles", "Parked Cessnas", "GA traffic"}, {form.chkOptionalScenery_1.Text, form.chkStaticAC_1.Text, form.chkCustomAI_1.Text})
         Assert.Empty(answers.Messages)
+        File.WriteAllText("Config.dat", File.ReadAllText("Config.dat").Replace("SCENERY_1", "NONE"))
+        Reopen()
+        Assert.Equal((form.ClientSize.Width - form.chkStaticAC_1.Width) \ 2, form.chkStaticAC_1.Left)
     End Sub
 
     <Fact>
@@ -164,6 +167,9 @@ Public Class InstallerTests
         TypeAndLeave(form.tbPath_FS, sSim)
         Assert.Equal(sSim, form.tbPath_FS.Text)
         Assert.Single(answers.Messages)
+        Click(form.rbFS9)
+        TypeAndLeave(form.tbPath_FS, sSim & "\Addon Scenery")
+        Assert.True(answers.Saw("The selected folder does not contain FS9."))
     End Sub
 
     <Fact>
@@ -218,6 +224,14 @@ Public Class InstallerTests
         TypeAndLeave(form.tbPath_Install, sSim & "\Addon Scenery\Other")
         Assert.True(answers.Saw("Specified folder is not empty.  Continue?"))
         Assert.Equal("", form.tbPath_Install.Text)
+
+        answers.Answer = Function(s) DialogResult.Yes
+        Click(form.rbUpdate)
+        TypeAndLeave(form.tbPath_Install, sSim & "\Addon Scenery\scenery")
+        Assert.True(answers.Saw("ZZTT must be installed in a separate folder in Addon Scenery."))
+        Assert.Equal("", form.tbPath_Install.Text)
+        TypeAndLeave(form.tbPath_Install, sSim & "\Addon Scenery\Other")
+        Assert.Equal({sSim & "\Addon Scenery\Other", ""}, {GetField(form, "sPath_Install_FSX"), GetField(form, "sPath_Install_FS9")})
     End Sub
 
     <Fact>
@@ -237,6 +251,7 @@ Public Class InstallerTests
 
     <Fact>
     Public Sub I5_Compatibility_SingleOrMultiple_AndNoToNotFoundUnticks()
+        AddConfig("COMPATIBLE_WITH = Vic+")
         Open()
         Choose(form.rbFS9, form.rbNew)
         Assert.True(form.gbCompatibility_Addons.Visible)
@@ -244,6 +259,7 @@ Public Class InstallerTests
         Click(form.rbCompatibility_Multiple)
         Assert.False(form.gbCompatibility_Addons.Visible)
         Assert.True(form.chkUT.Visible And form.chkVanPlus.Visible And form.chkEVI.Visible)
+        Assert.False(form.chkVicPlus.Visible)
         answers.Answer = Function(s) If(s.StartsWith("EVI Shorelines"), DialogResult.Yes, DialogResult.No)
         For Each chk As CheckBox In {form.chkUT, form.chkVanPlus, form.chkBCRoads, form.chkEVI}
             Click(chk)
@@ -271,11 +287,20 @@ Public Class InstallerTests
         Assert.True(File.Exists(Path.Combine(sSim, "SimObjects", "Airplanes", "Beaver", "aircraft.cfg")))
         Assert.Contains("[Area.002]" & vbCrLf & "Title=ZZTT V1" & vbCrLf & "Local=Addon Scenery\ZZTT V1\ZZTT" & vbCrLf & "Active=TRUE", SceneryCfg())
         Assert.True(File.Exists(Path.Combine(sSim, "config", "Microsoft", "FSX", "scenery.cfg.bak")))
+
+        Reopen()
+        Choose(form.rbFSX, form.rbNew)
+        TypeAndLeave(form.tbPath_Install, sSim & "\fsx.exe\ZZTT")
+        Click(form.btnInstall)
+        Assert.True(answers.Saw("Unable to access """ & sSim & "\fsx.exe\ZZTT"" or one of its sub-folders."), String.Join("|", answers.Messages))
     End Sub
 
     <Fact>
     Public Sub I6_Fs9Install_DisablesUntickedScenery_UnzipsZipEntry_AndUsesMultipleCompatibility()
         AddConfig("SCENERY_2 = Docks | Docks.zip")
+        AddConfig("CUSTOM_LIGHTS = True")
+        MakeFile(Path.Combine(sArchive, "FS9", "ZZTT", "scenery", "ADE_ZZTT_Custom_Lights.bgl.xxx"))
+        MakeFile(Path.Combine(sArchive, "FS9", "ZZTT", "scenery", "ADE_ZZTT_Stock_Lights.bgl"))
         Using zip As New Ionic.Zip.ZipFile
             zip.AddEntry("scenery/Docks.bgl", "")
             Directory.CreateDirectory(Path.Combine(sArchive, "FS9", "Optional Scenery"))
@@ -284,6 +309,7 @@ Public Class InstallerTests
         Open()
         Choose(form.rbFS9, form.rbNew)
         form.chkOptionalScenery_1.Checked = False
+        form.rbLights_Custom.Checked = True
         Click(form.rbCompatibility_Multiple)
         Click(form.chkUT)
         Click(form.btnInstall)
@@ -292,6 +318,7 @@ Public Class InstallerTests
         Assert.False(Installed("ZZTT/scenery/Vehicles_FS9.bgl"))
         Assert.True(Installed("ZZTT/scenery/Docks.bgl"))
         Assert.True(Installed("ZZTT Landclass/scenery/ZZTT_LC.bgl"))
+        Assert.True(Installed("ZZTT/scenery/ADE_ZZTT_Custom_Lights.bgl") And Installed("ZZTT/scenery/ADE_ZZTT_Stock_Lights.bgl.xxx"))
         Dim sCfg As String = File.ReadAllText(Path.Combine(sSim, "scenery.cfg"))
         Assert.Contains("Title=Enable for Default - ZZTT V1" & vbCrLf & "Local=Addon Scenery\ZZTT V1\Compatibility Files\Default" & vbCrLf & "Active=TRUE", sCfg)
         Assert.Contains("Title=Enable for UT - ZZTT V1" & vbCrLf & "Local=Addon Scenery\ZZTT V1\Compatibility Files\UT" & vbCrLf & "Active=FALSE", sCfg)
@@ -303,6 +330,7 @@ Public Class InstallerTests
         Open()
         InstallFsx()
         MakeFile(sSim & "/Addon Scenery/ZZTT V1/ZZTT/scenery/Old.bgl")
+        MakeFile(sSim & "/Addon Scenery/ZZTT V1/ZZTT/scenery/traffic_Mine.bgl")
         Reopen()
         Choose(form.rbFSX, form.rbUpdate)
         Assert.Equal(sSim & "\Addon Scenery\ZZTT V1", form.tbPath_Install.Text)
@@ -310,6 +338,7 @@ Public Class InstallerTests
         Assert.True(answers.Saw("ZZTT V1 for FSX has been installed succesfully."))
         Assert.False(Installed("ZZTT/scenery/Old.bgl"))
         Assert.True(Installed("ZZTT/scenery/ADE_ZZTT_01.bgl"))
+        Assert.True(Installed("ZZTT/scenery/traffic_Mine.bgl"))
 
         ' A folder where an unticked scenery file must be renamed to makes the install fail partway.
         MakeFile(sSim & "/Addon Scenery/ZZTT V1/ZZTT/scenery/Old.bgl")
@@ -379,11 +408,25 @@ Public Class InstallerTests
         Assert.Contains("Title=Title B", SceneryCfg())
         Assert.Equal(0, Library(sA, False, True))
         Assert.Equal(-1, Library("", True, False))
+        File.WriteAllText(Path.Combine(sSim, "config", "Microsoft", "FSX", "scenery.cfg"), "")
+        Assert.Equal(1, Library(sA, True, False))
+        Assert.Contains("Title=Title A", SceneryCfg())
     End Sub
 
     Private Shared Function GetLastPathElementOf(ByVal sPath As String) As String
         Return sPath.Substring(sPath.LastIndexOf("\") + 1)
     End Function
+
+    <Fact>
+    Public Sub MoveFolder_MovesEachSubfolderUnderItsOwnName()
+        Open()
+        Dim sFrom As String = NewFolder(), sTo As String = NewFolder()
+        MakeFile(sFrom & "/A/a.bgl")
+        MakeFile(sFrom & "/B/b.bgl")
+        MakeFile(sFrom & "/c.bgl")
+        form.MoveFolder(sFrom, sTo)
+        Assert.Equal({"A/a.bgl", "B/b.bgl", "c.bgl"}, Directory.GetFiles(sTo, "*", SearchOption.AllDirectories).Select(Function(s) s.Substring(sTo.Length + 1)).OrderBy(Function(s) s))
+    End Sub
 
     <Fact>
     Public Sub GetInstallerItem_SplitsLabelAndValue()

@@ -27,7 +27,7 @@ Partial Public Class FS_Installer
         Dim nY As Integer = ConfigurePanel_Compatibility()
 
         'Configure Optional Scenery and Static Aircraft Selections
-        nY = ConfigurePanel_OptionalScenery(bInitialize, gbCompatibility_Addons.Location.Y, 60)
+        nY = ConfigurePanel_OptionalScenery(bInitialize, nY, 60)
 
         'Configure CustomAI checkboxes
         nY = ConfigurePanel_CustomAI(nY, 50)
@@ -80,7 +80,7 @@ Partial Public Class FS_Installer
         chkUT.Visible = rbCompatibility_Multiple.Checked
         chkPNW.Visible = rbCompatibility_Multiple.Checked And rbFSX.Checked
         chkVanPlus.Visible = bVanPlus And rbCompatibility_Multiple.Checked
-        chkVicPlus.Visible = bVicPlus And rbCompatibility_Multiple.Checked
+        chkVicPlus.Visible = bVicPlus And rbCompatibility_Multiple.Checked And rbFSX.Checked
         chkBCRoads.Visible = bBCRoads And rbCompatibility_Multiple.Checked And Not rbFSX.Checked
         chkEVI.Visible = bEVI And rbCompatibility_Multiple.Checked And Not rbFSX.Checked
 
@@ -148,7 +148,7 @@ Partial Public Class FS_Installer
             'Configure CYYJ Compatibility checkboxes
             nY_Base = lblCompatibility.Location.Y + SPACING_CHK
             chkUT.Text = IIf(rbFSX.Checked, "UTX - Canada", "UT - Can/Aka").ToString
-            nX_Base = rbUT.Width
+            nX_Base = chkUT.Width
             If chkPNW.Visible Then nX_Base += SPACING_CHK + chkPNW.Width
             If chkVanPlus.Visible Then nX_Base += SPACING_CHK + chkVanPlus.Width
             If chkVicPlus.Visible Then nX_Base += SPACING_CHK + chkVicPlus.Width
@@ -345,9 +345,10 @@ Partial Public Class FS_Installer
                 nX_Base = chkStaticAC_1.Location.X + chkStaticAC_1.Width + SPACING_CHK
             Else
                 ' When the rows are combined, nX_Base still holds the next free X left by the
-                ' scenery placement, so static aircraft continue on the same line.
-                chkStaticAC_1.Location = New Point(nX_Base, nY_Base)
-                nX_Base += chkStaticAC_1.Width + SPACING_CHK
+                ' scenery placement, so static aircraft continue on the same line. With no
+                ' scenery row they are centred on their own width.
+                chkStaticAC_1.Location = New Point(If(nX_First > 0, nX_Base, (Me.ClientSize.Width - nX_Second) \ 2), nY_Base)
+                nX_Base = chkStaticAC_1.Location.X + chkStaticAC_1.Width + SPACING_CHK
             End If
             If chkStaticAC_2.Visible Then
                 chkStaticAC_2.Location = New Point(nX_Base, nY_Base)

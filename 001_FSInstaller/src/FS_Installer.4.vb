@@ -429,6 +429,8 @@ Partial Public Class FS_Installer
                     If fMulti < 0 Then
                         tbPath_Install.Text = ""
                         rbUpdate.Checked = False
+                        bUpdate_VicPlus = False
+                        rbUpdate_VicPlus.Checked = False
                     ElseIf fMulti = 0 Then
                         'Check special V+ FSX case of missing CYYJ before quitting
                         If bUpdate_VicPlus Then
@@ -466,6 +468,7 @@ Partial Public Class FS_Installer
                 End If
             Catch ex As UnauthorizedAccessException
                 MsgBox("You are not authorized to access this folder")
+                Me.Cursor = Cursors.Arrow
             End Try
         End If
 
@@ -502,6 +505,7 @@ Partial Public Class FS_Installer
                     'Do not install directly in the Addon Scenery folder of FS9 or FSX
                     If FileExists(GetFileFolder(sFolder) & "\fs9.exe", False) Or FileExists(GetFileFolder(sFolder) & "\fsx.exe", False) Then
                         MsgBox(AIRPORT & " must be installed in a separate folder in Addon Scenery.")
+                        tbPath_Install.Text = ""
                         GoTo NotAllowed
                     End If
                 End If
@@ -528,8 +532,8 @@ Partial Public Class FS_Installer
                                     End If
                                     ' Unlike the search in FindInstalled, there is no Cancel here.
                                     ' No just moves on to the next copy.
-                                    If MsgBox(sPrompt & sDesire & """?", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
-                                        tbPath_Install.Text = tbPath_Install.Text & "\" & sDesire
+                                    If MsgBox(sPrompt & sDesire.TrimStart("\"c) & """?", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
+                                        tbPath_Install.Text = tbPath_Install.Text & sDesire
                                         fMulti = 1
                                         Exit For
                                     End If
@@ -548,8 +552,8 @@ Partial Public Class FS_Installer
                             tbPath_Install.Text = ""
                         End If
                     ElseIf fMulti > 1 Then
-                        If MsgBox("How about """ & sDesire & """?", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
-                            tbPath_Install.Text = tbPath_Install.Text & "\" & sDesire
+                        If MsgBox("How about """ & sDesire.TrimStart("\"c) & """?", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
+                            tbPath_Install.Text = tbPath_Install.Text & sDesire
                         Else
                             tbPath_Install.Text = ""
                         End If
@@ -564,6 +568,7 @@ Partial Public Class FS_Installer
                     Me.Cursor = Cursors.Arrow  'won't work in sub
                 Catch ex As UnauthorizedAccessException
                     MsgBox("You are not authorized to access this folder")
+                    tbPath_Install.Text = ""
                 End Try
 
             Else

@@ -60,8 +60,8 @@ Partial Public Class FS_Installer
 
         bFS9 = (sVer = "FS9")
         bFSX = (sVer = "FSX")
-        ' This Enabled value only feeds bUpdate_VicPlus on the next line. The Enabled state itself
-        ' is overwritten a few lines below by bInstalled.
+        ' The Victoria+ update is offered only for FSX with Victoria+ V7 installed. This Enabled
+        ' value feeds bUpdate_VicPlus on the next line and is kept below.
         rbUpdate_VicPlus.Enabled = (rbFSX.Checked And bInstalled_VicPlus_FSX_V7)
         bUpdate_VicPlus = (rbUpdate_VicPlus.Enabled And rbUpdate_VicPlus.Checked)
 
@@ -69,7 +69,7 @@ Partial Public Class FS_Installer
         lblAirport.Enabled = bInstalled
         rbNew.Enabled = bInstalled
         rbUpdate.Enabled = bInstalled
-        rbUpdate_VicPlus.Enabled = bInstalled
+        rbUpdate_VicPlus.Enabled = bInstalled And rbUpdate_VicPlus.Enabled
 
         bInstalled = bInstalled Or bUpdate_VicPlus
 
@@ -392,7 +392,7 @@ Partial Public Class FS_Installer
             End If
 
             ' Only a new install stores the typed folder directly, while updates go through
-            ' CheckInstallFolder.
+            ' CheckInstallFolder. Either way the folder is kept for the chosen simulator and mode.
             If rbNew.Checked Then
                 If Not FolderEmpty(tbPath_Install.Text, False) Then
                     If MsgBox("Specified folder is not empty.  Continue?", vbOKCancel) = vbCancel Then
@@ -405,8 +405,12 @@ Partial Public Class FS_Installer
                 ElseIf rbFSX.Checked Then
                     sPath_Install_FSX = tbPath_Install.Text
                 End If
-            Else
+            ElseIf rbFS9.Checked Then
                 sPath_Install_FS9 = CheckInstallFolder(TOPFOLDER, KEYFILE)
+            ElseIf rbUpdate_VicPlus.Checked Then
+                sPath_VicPlus = CheckInstallFolder(TOPFOLDER, KEYFILE)
+            Else
+                sPath_Install_FSX = CheckInstallFolder(TOPFOLDER, KEYFILE)
             End If
 
             SetVer()
@@ -595,10 +599,10 @@ Partial Public Class FS_Installer
             ' their last values.
             bInstalled_VanPlus = FSAddOnAppInstalled("VancouverPlus")
             bInstalled_UT_FS9 = (GetRegItem("Ultimate Terrain - Canada & Alaska", "", False, True) <> "")
-            ' This searches all of Addon Scenery for the file, so that folder must exist under the
-            ' sim folder, since GetFiles throws on a missing directory.
-            bInstalled_BCRoads = (My.Computer.FileSystem.GetFiles(tbPath_FS.Text & "\Addon Scenery", FileIO.SearchOption.SearchAllSubDirectories, "BCARTERIAL1.BGL").Count > 0)
-            bInstalled_EVI = (My.Computer.FileSystem.GetFiles(tbPath_FS.Text & "\Addon Scenery", FileIO.SearchOption.SearchAllSubDirectories, "EVI04_VTP.bgl").Count > 0)
+            ' This searches all of Addon Scenery for the file. GetFiles throws on a missing
+            ' directory, so a sim folder without Addon Scenery counts as neither installed.
+            bInstalled_BCRoads = My.Computer.FileSystem.DirectoryExists(tbPath_FS.Text & "\Addon Scenery") AndAlso (My.Computer.FileSystem.GetFiles(tbPath_FS.Text & "\Addon Scenery", FileIO.SearchOption.SearchAllSubDirectories, "BCARTERIAL1.BGL").Count > 0)
+            bInstalled_EVI = My.Computer.FileSystem.DirectoryExists(tbPath_FS.Text & "\Addon Scenery") AndAlso (My.Computer.FileSystem.GetFiles(tbPath_FS.Text & "\Addon Scenery", FileIO.SearchOption.SearchAllSubDirectories, "EVI04_VTP.bgl").Count > 0)
         Else
             bInstalled_UT_FSX = (GetRegItem("Ultimate Terrain X - Canada", "", False, True) <> "")
             bInstalled_ORBX_PNW = My.Computer.FileSystem.DirectoryExists(tbPath_FS.Text & "\ORBX\FTX_NA")

@@ -233,11 +233,11 @@ Partial Public Class FS_Installer
 
         sFolder_Install = tbPath_Install.Text
         If sFolder_Install <> "" Then
-            If Not My.Computer.FileSystem.DirectoryExists(sFolder_Install) Then
-                My.Computer.FileSystem.CreateDirectory(sFolder_Install)
-            End If
             sErrMsg = ""
             Try
+                If Not My.Computer.FileSystem.DirectoryExists(sFolder_Install) Then
+                    My.Computer.FileSystem.CreateDirectory(sFolder_Install)
+                End If
                 If bUpdate_VicPlus Then
                     'Override with Vic+ folder names
                     sTopFolder = TOPFOLDER_VICPLUS
@@ -331,7 +331,7 @@ Partial Public Class FS_Installer
                                     DeleteCYYJFromVicPlus(sTemp, sPath_Installed_VicPlus_V7)
                                     ' DeleteCYYJFromVicPlus also removes CCGS_Laurier*.bgl, so the
                                     ' updated Laurier file is copied back afterwards.
-                                    CopyFile("VicPlus FSX Updates\CCGS_Laurier_(Shoal Pt)_FSX.BGL", sTemp, False)
+                                    CopyFile(sFolder_Archive & "VicPlus FSX Updates\CCGS_Laurier_(Shoal Pt)_FSX.BGL", sTemp, False)
                                     ' A Vic+ update disables facility_CAP5.bgl, so it is
                                     ' re-enabled once CYYJ is no longer inside Vic+.
                                     ReEnableFile(sTemp & "\facility_CAP5.bgl")
@@ -456,7 +456,7 @@ Partial Public Class FS_Installer
         If bUpdate_VicPlus Then
             DeleteCYYJFromVicPlus(sFolder_Main_Scenery, sFolder_Install)
         Else
-            CopyFiles(sFolder_bak & "\scenery", sFolder_Main_Scenery, "traffic*.bgl", False)
+            CopyFiles(sFolder_bak & "\" & GetLastPathElement(sFolder_Main) & "\scenery", sFolder_Main_Scenery, "traffic*.bgl", False)
         End If
         ' This counts one progress step. InstallBaseFiles counts three.
         My.Forms.ProgressBar.IncProgressBar(1)

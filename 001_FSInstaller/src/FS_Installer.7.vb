@@ -20,13 +20,12 @@ Partial Public Class FS_Installer
         If CUSTOM_LIGHTS Then
             For Each sFile As String In My.Computer.FileSystem.GetFiles(sFolder_Main_Scenery)
                 If GetLastPathElement(sFile).StartsWith("ADE_", StringComparison.OrdinalIgnoreCase) Then
-                    ' The test runs on the full path, where "Custom" cannot be at index 0.
+                    ' The test runs on the file name, where "Custom" cannot be at index 0.
                     ' "Custom" is tested first, so a name holding both words counts as a custom
-                    ' file. Custom files are disabled for Stock lights and otherwise left as they
-                    ' are.
-                    If sFile.IndexOf("Custom", StringComparison.OrdinalIgnoreCase) > 0 Then
-                        If rbLights_Stock.Checked Then DisableFile(sFile)
-                    ElseIf sFile.IndexOf("Stock", StringComparison.OrdinalIgnoreCase) > 0 Then
+                    ' file. Custom files are disabled for Stock lights and otherwise re-enabled.
+                    If GetLastPathElement(sFile).IndexOf("Custom", StringComparison.OrdinalIgnoreCase) > 0 Then
+                        If rbLights_Stock.Checked Then DisableFile(sFile) Else ReEnableFile(sFile)
+                    ElseIf GetLastPathElement(sFile).IndexOf("Stock", StringComparison.OrdinalIgnoreCase) > 0 Then
                         If rbLights_Custom.Checked Then DisableFile(sFile) Else ReEnableFile(sFile)
                     End If
                 End If
@@ -284,7 +283,7 @@ Partial Public Class FS_Installer
 
         My.Forms.ProgressBar.UpdateProgressBar(-1, -1, "Installing miscellaneous files")
 
-        CopyFiles(sFolder_Archive & "AI\Flight Plans", sFolder_Install & "\AI Flight Plans", "", False)
+        CopyFiles(sFolder_Archive & "AI\Flight Plans", sFolder_Install & "\AI", "", False)
         CopyFile(ADDON_NAME & " User Manual.pdf", sFolder_Install, False)
         CopyFile(sFolder_Archive & "halo.bmp", sFolder_Install, False)
         CopyFile(sFolder_Archive & "EULA.txt", sFolder_Install, False)

@@ -261,8 +261,8 @@ Deleted:
                             enc = New System.Text.UTF32Encoding(True, True)
                         End If
                         'if none of the above, then keep the default ANSI
-                        fsIn.Close()
                     End If
+                    fsIn.Close()
                 End If
             End If
 
@@ -426,10 +426,9 @@ Deleted:
         'I think the issue is that this code is running in a module, so the process window is holding up a handle to sFolder_Source
         'is delay helps. callng move from another directory is a better work around
         If FolderExists(sFolder_Source, False) Then
-            Dim sName As String = GetLastPathElement(sFolder_Source)
             Dim sFolder As String
             For Each sFolder In My.Computer.FileSystem.GetDirectories(sFolder_Source, Microsoft.VisualBasic.FileIO.SearchOption.SearchTopLevelOnly)
-                My.Computer.FileSystem.MoveDirectory(sFolder, sFolder_Dest & "\" & sName, True)
+                My.Computer.FileSystem.MoveDirectory(sFolder, sFolder_Dest & "\" & GetLastPathElement(sFolder), True)
             Next
             Dim sFile As String
             For Each sFile In My.Computer.FileSystem.GetFiles(sFolder_Source, Microsoft.VisualBasic.FileIO.SearchOption.SearchTopLevelOnly)
