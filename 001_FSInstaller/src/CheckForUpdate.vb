@@ -34,7 +34,7 @@ Friend Module CheckForUpdate
         With FS_Installer
             If String.CompareOrdinal(sRelease, .RELEASE) > 0 Then
                 MsgBox("Release " & sRelease & " of " & .AIRPORT & " " & .VERSION & " is available from " & .SERVER & "." & _
-                    IIf(.REPORT_TO <> "", vbCrLf & vbCrLf & "Please report problems to " & .REPORT_TO & ".", "").ToString)
+                    IIf(.REPORT_TO <> "", vbCrLf & vbCrLf & "Please report problems to " & .REPORT_TO & ".", ""))
             ElseIf bMsg Then
                 MsgBox(.AIRPORT & " " & .VERSION & " release " & .RELEASE & " is current.")
             End If

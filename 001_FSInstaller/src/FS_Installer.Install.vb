@@ -86,8 +86,6 @@ Partial Public Class FS_Installer
         Dim sCoast As String
         Dim sLine2 As String
 
-        Dim iTemp As Integer
-
         ' pbMax is reset on every call, so clicking Install again does not add to the last total.
         ' The additions must match the IncProgressBar steps made during the install. For example,
         ' with the VIVA base and 3 + 4 HTAI aircraft folders, the total is PB_COUNT_BASE + 1 + 7.
@@ -178,13 +176,10 @@ Partial Public Class FS_Installer
                 If rbAI_VFC_HTAI.Checked Then
                     ' These relative paths resolve against the working directory. If a folder is
                     ' missing, an exception is thrown before the confirmation prompt appears.
-                    iTemp = My.Computer.FileSystem.GetDirectories("AI\Aircraft\VFC-HTAI-C152", FileIO.SearchOption.SearchTopLevelOnly).Count
-                    pbMax = pbMax + iTemp
-                    iTemp = My.Computer.FileSystem.GetDirectories("AI\Aircraft\VFC-HTAI-C172", FileIO.SearchOption.SearchTopLevelOnly).Count
-                    pbMax = pbMax + iTemp
+                    pbMax = pbMax + My.Computer.FileSystem.GetDirectories("AI\Aircraft\VFC-HTAI-C152", FileIO.SearchOption.SearchTopLevelOnly).Count
+                    pbMax = pbMax + My.Computer.FileSystem.GetDirectories("AI\Aircraft\VFC-HTAI-C172", FileIO.SearchOption.SearchTopLevelOnly).Count
                 Else
-                    iTemp = My.Computer.FileSystem.GetDirectories("AI\Aircraft\VFC-Freeware-C172", FileIO.SearchOption.SearchTopLevelOnly).Count
-                    pbMax = pbMax + iTemp
+                    pbMax = pbMax + My.Computer.FileSystem.GetDirectories("AI\Aircraft\VFC-Freeware-C172", FileIO.SearchOption.SearchTopLevelOnly).Count
                 End If
             End If
         End If

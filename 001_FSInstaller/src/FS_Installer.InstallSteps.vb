@@ -1,21 +1,6 @@
 Partial Public Class FS_Installer
     Inherits System.Windows.Forms.Form
 
-    'Version
-
-    'A/C
-
-    'Folders
-
-    'Others
-
-    'AI
-
-    'Optional Scenery
-
-
-    'Static AC
-
     Private Sub InstallOptionalScenery()
         If CUSTOM_LIGHTS Then
             For Each sFile As String In My.Computer.FileSystem.GetFiles(sFolder_Main_Scenery)
@@ -476,7 +461,6 @@ Partial Public Class FS_Installer
         End If
     End Sub
 
-    'FS_Installer_GUI
     Private Sub Form_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.MouseClick
         ' This runs on mouse clicks, despite its name.
         Me.Focus() 'Ensure the form is the active window by forceing a focus on this form
@@ -525,10 +509,10 @@ Partial Public Class FS_Installer
                 oFile.Close()
                 oFile.Dispose()
                 DeleteFile(sFolder_Archive & "Contents.txt")
-            Catch iErr As Exception
+            Catch ex As Exception
                 ' An error stops the loop, so entries after the failing one remain, and so does
                 ' Contents.txt.
-                MsgBox("Unable to read file list (""Contents.txt"") or to clear one or more temporary files." & vbCrLf & vbCrLf & iErr.Message)
+                MsgBox("Unable to read file list (""Contents.txt"") or to clear one or more temporary files." & vbCrLf & vbCrLf & ex.Message)
                 If oFile IsNot Nothing Then
                     oFile.Close()
                     oFile.Dispose()
@@ -539,7 +523,6 @@ Partial Public Class FS_Installer
         End
     End Sub
 
-    'FS_Installer_Modules
     Private Function FindSceneryLibrary() As String
         ' Returns the full path of scenery.cfg, or an empty string after telling the user it was
         ' not found.
@@ -610,7 +593,7 @@ Partial Public Class FS_Installer
         End If
         If sFSFolder = "" Then
             'FS Library not found
-            MsgBox("Unable to locate " & IIf(rbFSX.Checked, "FSX", "FS9").ToString & " Scenery Library")
+            MsgBox("Unable to locate " & IIf(rbFSX.Checked, "FSX", "FS9") & " Scenery Library")
         End If
 
         Return sFSFolder

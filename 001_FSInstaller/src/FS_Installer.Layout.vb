@@ -92,10 +92,9 @@ Partial Public Class FS_Installer
             '**************************************************
             'Configure CYYJ Compatibility with ADDONs radio buttons
             nY_Base = Me.rbDefault.Location.Y
-            ' IIf returns Object and evaluates both branches, hence ToString. The label width it
-            ' produces feeds the width sum below.
-            rbUT.Text = IIf(rbFSX.Checked, "UTX - Canada", "UT - Can/Aka").ToString
-            rbVanPlus.Text = IIf(rbFSX.Checked, "Van+ (no PNW)", "Vancouver+").ToString
+            ' The label width these texts produce feeds the width sum below.
+            rbUT.Text = IIf(rbFSX.Checked, "UTX - Canada", "UT - Can/Aka")
+            rbVanPlus.Text = IIf(rbFSX.Checked, "Van+ (no PNW)", "Vancouver+")
             ' This width sum must visit the same visible buttons as the positioning pass below.
             ' The box gets a 10 px margin each side and no trailing SPACING_RB.
             nX_Base = 10 + rbDefault.Width + SPACING_RB + rbUT.Width
@@ -147,7 +146,7 @@ Partial Public Class FS_Installer
             '**************************************************
             'Configure CYYJ Compatibility checkboxes
             nY_Base = lblCompatibility.Location.Y + SPACING_CHK
-            chkUT.Text = IIf(rbFSX.Checked, "UTX - Canada", "UT - Can/Aka").ToString
+            chkUT.Text = IIf(rbFSX.Checked, "UTX - Canada", "UT - Can/Aka")
             nX_Base = chkUT.Width
             If chkPNW.Visible Then nX_Base += SPACING_CHK + chkPNW.Width
             If chkVanPlus.Visible Then nX_Base += SPACING_CHK + chkVanPlus.Width

@@ -83,7 +83,7 @@ Partial Public Class FS_Installer
             TOPFOLDER = AIRPORT
             ADDON_NAME = AIRPORT & " " & VERSION
             KEYFILE = "ADE_" & AIRPORT & "_"
-            Me.Text = AIRPORT & " Installer - Version 1.13"
+            Me.Text = AIRPORT & " Installer - Version " & INSTALLER_VERSION
 
             rbCompatibility_Multiple.Checked = False
 

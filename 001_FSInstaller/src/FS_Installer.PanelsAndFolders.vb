@@ -3,7 +3,7 @@ Imports Microsoft.Win32
 Partial Public Class FS_Installer
     Inherits System.Windows.Forms.Form
 
-#Region "Constant Declarations"
+#Region "Panel Layout"
     ''' <summary>
     ''' Lays out the custom AI and aircraft rows below nY_Base and returns the y of the last row
     ''' placed, for the next panel to build on.
@@ -245,7 +245,7 @@ Partial Public Class FS_Installer
                 If Not objKey Is Nothing Then
                     'Key found, now look for data
                     If sItem <> "" Then
-                        sData = CStr(objKey.GetValue(sItem))
+                        sData = objKey.GetValue(sItem)
                         If Not sData Is Nothing Then
                             If fStrip Then
                                 ' Example: "C:\FS9\" becomes "C:\FS9", so callers can append "\"

@@ -29,7 +29,7 @@ Partial Public Class FS_Installer
         'assume they must be in sequence, so first found = last found
         'unless we are deleting an entry - then note where it is - but keep searching for the last entry
         Dim I As Integer
-        Dim lLayer As Integer
+        Dim iLine As Integer
         Dim iLastEntry As Integer
         Dim iLastArea As Integer
         Dim iLastLayer As Integer
@@ -62,24 +62,24 @@ Partial Public Class FS_Installer
                     If bDelete And iLastEntry >= 0 Then
                         'delete the entry
                         'find the next entry
-                        lLayer = iLastEntry + 1
+                        iLine = iLastEntry + 1
                         ' An entry runs from its [Area. header to the line before the next
                         ' header, or to the end of the file. The header line is blanked too,
                         ' but iDelete starts one line later, so the header's slot stays behind
                         ' as a single blank separator.
-                        Do Until lLayer >= sFile.Length OrElse sFile(lLayer).TrimStart.StartsWith("[Area.", StringComparison.OrdinalIgnoreCase)
+                        Do Until iLine >= sFile.Length OrElse sFile(iLine).TrimStart.StartsWith("[Area.", StringComparison.OrdinalIgnoreCase)
                             'find the start of the next [area. tag
                             If iDelete = -1 Then
                                 'presrve the first blank line before [area.. tag
-                                iDelete = lLayer
+                                iDelete = iLine
                             End If
                             'null out this line
-                            lLayer = iLastEntry
+                            iLine = iLastEntry
                             Do
-                                sFile(lLayer) = ""
-                                lLayer += 1
-                                If lLayer >= sFile.Length Then GoTo Deleted
-                            Loop Until sFile(lLayer).TrimStart.StartsWith("[Area.", StringComparison.OrdinalIgnoreCase)
+                                sFile(iLine) = ""
+                                iLine += 1
+                                If iLine >= sFile.Length Then GoTo Deleted
+                            Loop Until sFile(iLine).TrimStart.StartsWith("[Area.", StringComparison.OrdinalIgnoreCase)
                             'null out the blank spaces and up to the next [area. tag
                             GoTo Deleted
                         Loop
@@ -87,7 +87,7 @@ Deleted:
                         ' The scan resumes at the next [Area. header, which I += 1 below lands
                         ' on, so later matching entries are deleted as well. iDelete keeps
                         ' only the first one's position.
-                        I = lLayer - 1
+                        I = iLine - 1
                     ElseIf sLocal.Equals(sTemp, StringComparison.OrdinalIgnoreCase) OrElse sLocal.Equals(sRoot & "\" & sTemp, StringComparison.OrdinalIgnoreCase) Then
                         ' With bCreate a match does not end the scan, so a new entry is
                         ' appended even when one already exists.
@@ -121,7 +121,7 @@ Deleted:
             ' Format "#000" pads to at least three digits, so area 13 is written as
             ' "[Area.013]" and 1234 stays "1234". The leading vbCrLf separates the new entry
             ' from the previous one.
-            sTemp = vbCrLf & "[Area." & Format(iLastArea + 1, "#000") & "]" & vbCrLf & "Title=" & sName & vbCrLf & "Local=" & sLocal & vbCrLf & "Active=" & IIf(bEnable, "TRUE", "FALSE").ToString & vbCrLf & "Required=FALSE" & vbCrLf & "Layer=" & (iLastLayer + 1).ToString & vbCrLf
+            sTemp = vbCrLf & "[Area." & Format(iLastArea + 1, "#000") & "]" & vbCrLf & "Title=" & sName & vbCrLf & "Local=" & sLocal & vbCrLf & "Active=" & IIf(bEnable, "TRUE", "FALSE") & vbCrLf & "Required=FALSE" & vbCrLf & "Layer=" & (iLastLayer + 1).ToString & vbCrLf
             ' WriteTextFile has no Catch, so a failed write raises an exception here rather
             ' than returning -1.
             If WriteTextFile(sPath_Library, sTemp, True) Then
@@ -132,16 +132,16 @@ Deleted:
 
         ElseIf bDelete And iDelete >= 0 Then
             'it's in the existing file - delete it
-            lLayer = iDelete
+            iLine = iDelete
             For I = iDelete To sFile.Length - 1
                 ' Keep a line unless it is blank and follows a blank line. This collapses the
                 ' blank runs left by the deletion: "x","","","","y" becomes "x","","y".
                 If I = 0 Or sFile(I).Trim <> "" Or sFile(I - 1).Trim() <> "" Then
-                    sFile(lLayer) = sFile(I)
-                    lLayer += 1
+                    sFile(iLine) = sFile(I)
+                    iLine += 1
                 End If
             Next
-            ReDim Preserve sFile(lLayer - 1)
+            ReDim Preserve sFile(iLine - 1)
             ' Deleting first means WriteTextFile finds no file to read a byte-order mark from,
             ' so the rewritten library is always written with Encoding.Default.
             DeleteFile(sPath_Library)
@@ -374,7 +374,7 @@ Deleted:
             If sMask = "" Then sMask = "*.*"
             Dim sFile As String
             For Each sFile In My.Computer.FileSystem.GetFiles(sFolder_Source, Microsoft.VisualBasic.FileIO.SearchOption.SearchTopLevelOnly, sMask)
-                MoveFile((sFile), sFolder_Dest)
+                MoveFile(sFile, sFolder_Dest)
             Next
 
         End If
@@ -544,15 +544,13 @@ Deleted:
 
     Friend Function BackupFile(ByRef sPath As String) As Boolean
         'create a backup .bak file
-        Dim sBackup As String
         Try
             ' An empty path or a missing file is not an error and returns True. An existing
             ' .bak is overwritten.
             If sPath <> "" Then
                 If My.Computer.FileSystem.FileExists(sPath) Then
                     'backup the existing file
-                    sBackup = sPath & ".bak"
-                    My.Computer.FileSystem.CopyFile(sPath, sBackup, True)
+                    My.Computer.FileSystem.CopyFile(sPath, sPath & ".bak", True)
                 End If
             End If
 

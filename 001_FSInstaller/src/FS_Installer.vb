@@ -85,8 +85,6 @@ Partial Public Class FS_Installer
     ''' </summary>
     Private Const SUBPATH_VICPLUS As String = "FSAddon\VictoriaPlus"
 
-    ' --- var ---
-
     Friend AIRPORT As String = ""
     ''' <summary>
     ''' This is separate from INSTALLER_VERSION. It is a Friend field that other code in the
