@@ -32,7 +32,7 @@ Partial Class MipmapManager
         Me.tbMask = New System.Windows.Forms.TextBox()
         Me.chkSubDir = New System.Windows.Forms.CheckBox()
         Me.btnGo = New System.Windows.Forms.Button()
-        Me.btnSelect_Ave = New System.Windows.Forms.Button()
+        Me.btnPath_Save = New System.Windows.Forms.Button()
         Me.tbPath_Save = New System.Windows.Forms.TextBox()
         Me.btnPath_Source = New System.Windows.Forms.Button()
         Me.tbPath_Source = New System.Windows.Forms.TextBox()
@@ -138,14 +138,14 @@ Partial Class MipmapManager
         Me.btnGo.Text = "Process Textures"
         Me.btnGo.UseVisualStyleBackColor = True
         '
-        'btnSelect_Ave
+        'btnPath_Save
         '
-        Me.btnSelect_Ave.Location = New System.Drawing.Point(486, 145)
-        Me.btnSelect_Ave.Name = "btnSelect_Ave"
-        Me.btnSelect_Ave.Size = New System.Drawing.Size(56, 30)
-        Me.btnSelect_Ave.TabIndex = 93
-        Me.btnSelect_Ave.Text = "Select"
-        Me.btnSelect_Ave.UseVisualStyleBackColor = True
+        Me.btnPath_Save.Location = New System.Drawing.Point(486, 145)
+        Me.btnPath_Save.Name = "btnPath_Save"
+        Me.btnPath_Save.Size = New System.Drawing.Size(56, 30)
+        Me.btnPath_Save.TabIndex = 93
+        Me.btnPath_Save.Text = "Select"
+        Me.btnPath_Save.UseVisualStyleBackColor = True
         '
         'tbPath_Save
         '
@@ -211,7 +211,7 @@ Partial Class MipmapManager
         Me.Controls.Add(Me.tbMask)
         Me.Controls.Add(Me.chkSubDir)
         Me.Controls.Add(Me.btnGo)
-        Me.Controls.Add(Me.btnSelect_Ave)
+        Me.Controls.Add(Me.btnPath_Save)
         Me.Controls.Add(Me.tbPath_Save)
         Me.Controls.Add(Me.btnPath_Source)
         Me.Controls.Add(Me.tbPath_Source)
@@ -234,7 +234,7 @@ Partial Class MipmapManager
     Friend WithEvents tbMask As System.Windows.Forms.TextBox
     Friend WithEvents chkSubDir As System.Windows.Forms.CheckBox
     Friend WithEvents btnGo As System.Windows.Forms.Button
-    Friend WithEvents btnSelect_Ave As System.Windows.Forms.Button
+    Friend WithEvents btnPath_Save As System.Windows.Forms.Button
     Friend WithEvents tbPath_Save As System.Windows.Forms.TextBox
     Friend WithEvents btnPath_Source As System.Windows.Forms.Button
     Friend WithEvents tbPath_Source As System.Windows.Forms.TextBox

@@ -32,7 +32,7 @@ Public Class MipmapManager
     Private Sub MakeTextures_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         Dim arrIni As New List(Of String)
 
-        Text = "Mipmap Manager - Version 0.05"
+        Text = APP_NAME + " - Version " + VERSION
         rbMipmaps_Yes.Checked = True
 
         ' Without an ini file both folders stay empty, and EnableControls then disables List Files
@@ -100,7 +100,7 @@ Public Class MipmapManager
         chkSubDir.Enabled = sFolder_Source <> "" AndAlso FolderExists(sFolder_Source, False) AndAlso My.Computer.FileSystem.GetDirectories(sFolder_Source).Count > 0
         chkMipmaps_Dither.Enabled = rbMipmaps_Yes.Checked
         tbPath_Save.Enabled = Not chkUpdate.Checked
-        btnSelect_Ave.Enabled = Not chkUpdate.Checked
+        btnPath_Save.Enabled = Not chkUpdate.Checked
         btnListFiles.Enabled = sFolder_Source <> ""
         ' Go needs a source folder, plus either in-place update or a save folder.
         btnGo.Enabled = btnListFiles.Enabled And (chkUpdate.Checked Or sFolder_Save <> "")
@@ -158,8 +158,8 @@ Public Class MipmapManager
         EnableControls()
     End Sub
 
-    Private Sub GetSaveFolder_Other(ByVal sender As Object, ByVal e As EventArgs) Handles tbPath_Save.TextChanged, btnSelect_Ave.Click
-        If sender Is btnSelect_Ave Then
+    Private Sub GetSaveFolder(ByVal sender As Object, ByVal e As EventArgs) Handles tbPath_Save.TextChanged, btnPath_Save.Click
+        If sender Is btnPath_Save Then
             ChooseFolder(tbPath_Save, sFolder_Save, False)
         End If
         sFolder_Save = tbPath_Save.Text
@@ -210,15 +210,13 @@ Public Class MipmapManager
                         If sFormat <> "" Then
                             ' The flag filled by GetFileFormat is the mipmap state, so "*" in the
                             ' M column marks a texture with mipmaps.
-                            sMessage = IIf(fAlpha, "* ", "  ").ToString()
+                            sMessage = IIf(fAlpha, "* ", "  ")
                             If sFormat = "8" Or sFormat = "24" Or sFormat = "32" Then
                                 sMessage += sFormat + "-bit"
                             Else
                                 sMessage += sFormat
                             End If
-                            ' TF_DXT1_na is 10 and is used here only as the width of the format
-                            ' column.
-                            sMessage = sMessage.PadRight(TF_DXT1_na, Chr(32)) + nWidth.ToString() + " x " + nHeight.ToString()
+                            sMessage = sMessage.PadRight(10, Chr(32)) + nWidth.ToString() + " x " + nHeight.ToString()
                         Else
                             i = s_file.LastIndexOf(".")
                             If i > 0 And i < (s_file.Length - 1) Then
@@ -271,8 +269,8 @@ Public Class MipmapManager
     End Sub
 
     Private Sub Go_Clicked(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnGo.Click
-        Dim s_file, sExt, sStub, sStart, sName, sFolder_Target, sFile_Target, sFile_TGA, sFile_Temp, sError, sMessage As String
-        Dim arrIgnore(), sLine, sino, sFolder_Backup, sFile_Alpha, sResult, sFolder_List, sFormat As String
+        Dim s_file, sSubFolder, sStub, sStart, sName, sFolder_Target, sFile_Target, sFile_TGA, sFile_Temp, sError, sMessage As String
+        Dim arrIgnore(), sLine, sExtension, sFile_Backup, sFile_Alpha, sResult, sSubFolder_Previous, sFormat As String
         Dim objProcess1 As Process = Nothing
         Dim objProcess2 As Process = Nothing
         Dim aryProcess As New List(Of String)
@@ -318,38 +316,38 @@ Public Class MipmapManager
             sFile_TGA = sStart + "\TGA.tga"
             sFile_Temp = sStart + "\24Bit.bmp"
             sFile_Alpha = sStart + "\alpha.bmp"
-            sFolder_Backup = sStart + "\backup.bmp"
+            sFile_Backup = sStart + "\backup.bmp"
 
             ProgressBar.NewProgressBar(My.Computer.FileSystem.GetFiles(sFolder_Source, objSearchOption, sMask).Count, "")
 
             nCnt = 0
-            sExt = "*"
+            sSubFolder = "*"
             For Each s_file In My.Computer.FileSystem.GetFiles(sFolder_Source, objSearchOption, sMask)
                 Try
-                    sino = s_file.Substring(s_file.Length - 3).ToLower()
-                    If sino.Equals("bmp") Or sino.Equals("dds") Then 'Use extension
+                    sExtension = s_file.Substring(s_file.Length - 3).ToLower()
+                    If sExtension.Equals("bmp") Or sExtension.Equals("dds") Then 'Use extension
                         sResult = ""
                         sLine = s_file.Substring(sFolder_Source.Length + 1)
                         sStub = GetLastPathElement(s_file)
                         sFolder_Target = GetFileFolder(s_file)
-                        ' sExt starts as "*", which no relative folder can equal. The first file
-                        ' therefore always counts as a change of folder.
-                        sFolder_List = sExt
+                        ' sSubFolder starts as "*", which no relative folder can equal. The first
+                        ' file therefore always counts as a change of folder.
+                        sSubFolder_Previous = sSubFolder
                         If Not sLine.Equals(sStub, StringComparison.OrdinalIgnoreCase) Then
-                            sExt = "\" + sLine.Substring(0, sLine.Length - sStub.Length - 1)
-                        ElseIf sExt = "*" Then
-                            sExt = ""
+                            sSubFolder = "\" + sLine.Substring(0, sLine.Length - sStub.Length - 1)
+                        ElseIf sSubFolder = "*" Then
+                            sSubFolder = ""
                         End If
 
                         ' This runs only when this file's folder differs from the previous file's.
                         ' Format.txt is then read once for each run of files from the same folder.
-                        If Not sExt.Equals(sFolder_List, StringComparison.OrdinalIgnoreCase) Then
+                        If Not sSubFolder.Equals(sSubFolder_Previous, StringComparison.OrdinalIgnoreCase) Then
                             sFormat = Nothing
-                            ReadTextFile_Line(sFolder_Source + sExt + "\" + "Format.txt", arrIgnore)
+                            ReadTextFile_Line(sFolder_Source + sSubFolder + "\" + "Format.txt", arrIgnore)
                         End If
 
                         ' The last four characters are dropped, which matches the three-letter
-                        ' extension check on sino.
+                        ' extension check on sExtension.
                         sName = sStub.Substring(0, sStub.Length - 4)
 
                         'Make a Targa file (1)
@@ -367,9 +365,9 @@ Public Class MipmapManager
                                 sFile_Target = sFolder_Save
                             End If
                             ' The target keeps the file's subfolder below either the save folder
-                            ' or, when updating, the source folder itself. sino supplies the
-                            ' lowercase extension.
-                            sFile_Target = sFile_Target + sExt + "\" + sName + "." + sino 'sino is file extension
+                            ' or, when updating, the source folder itself. sExtension supplies
+                            ' the lowercase extension.
+                            sFile_Target = sFile_Target + sSubFolder + "\" + sName + "." + sExtension
                             nFormat = GetSaveFormat(sFormat)
                             ' GetSaveFormat returns 0 for any format it cannot write. A nonzero
                             ' Integer is True here.
@@ -382,12 +380,12 @@ Public Class MipmapManager
                                 ' Order matters here. The old target is kept as a backup and then
                                 ' deleted, so that afterwards the target exists only if
                                 ' compression produced it.
-                                DeleteFile(sFolder_Backup)
-                                CopyFile(sFile_Target, sFolder_Backup, False)
+                                DeleteFile(sFile_Backup)
+                                CopyFile(sFile_Target, sFile_Backup, False)
                                 DeleteFile(sFile_Target) 'Delete old file and copy over a good one later
                                 CreateFolder(GetFileFolder(sFile_Target))
 
-                                ' sFile_Target ends with the lowercased sino, so this
+                                ' sFile_Target ends with the lowercased sExtension, so this
                                 ' case-sensitive test also matches a source named .DDS.
                                 If sFile_Target.EndsWith(".dds") Then
                                     ' CInt(True) is -1 in VB, so negating it passes 1 for True and
@@ -403,7 +401,7 @@ Public Class MipmapManager
 
                                 'Copy back old file and tell me what happened
                                 If Not FileExists(sFile_Target, False) Then
-                                    CopyFile(sFolder_Backup, sFile_Target, False) 'File didn't exist after processing, so copy it back again
+                                    CopyFile(sFile_Backup, sFile_Target, False) 'File didn't exist after processing, so copy it back again
                                 Else
                                     If sFile_Target.EndsWith(".bmp") And sError <> "" Then 'The BMP compressor may report an error although it wrote the file
                                         sError = ""

@@ -457,8 +457,7 @@ Module Utilities
             If sPath <> "" AndAlso FileExists(sPath, False) Then
                 ' Each backup overwrites the previous one, so only one generation is kept. For
                 ' example, "a.cfg" is copied to "a.cfg.bak".
-                Dim sBackupPath As String = sPath & ".bak"
-                My.Computer.FileSystem.CopyFile(sPath, sBackupPath, True)
+                My.Computer.FileSystem.CopyFile(sPath, sPath & ".bak", True)
                 Return 1
             End If
             Return 0
