@@ -601,8 +601,9 @@ Partial Public Class FS_Installer
             bInstalled_UT_FS9 = (GetRegItem("Ultimate Terrain - Canada & Alaska", "", False, True) <> "")
             ' This searches all of Addon Scenery for the file. GetFiles throws on a missing
             ' directory, so a sim folder without Addon Scenery counts as neither installed.
-            bInstalled_BCRoads = My.Computer.FileSystem.DirectoryExists(tbPath_FS.Text & "\Addon Scenery") AndAlso (My.Computer.FileSystem.GetFiles(tbPath_FS.Text & "\Addon Scenery", FileIO.SearchOption.SearchAllSubDirectories, "BCARTERIAL1.BGL").Count > 0)
-            bInstalled_EVI = My.Computer.FileSystem.DirectoryExists(tbPath_FS.Text & "\Addon Scenery") AndAlso (My.Computer.FileSystem.GetFiles(tbPath_FS.Text & "\Addon Scenery", FileIO.SearchOption.SearchAllSubDirectories, "EVI04_VTP.bgl").Count > 0)
+            Dim bAddonScenery As Boolean = My.Computer.FileSystem.DirectoryExists(tbPath_FS.Text & "\Addon Scenery")
+            bInstalled_BCRoads = bAddonScenery AndAlso (My.Computer.FileSystem.GetFiles(tbPath_FS.Text & "\Addon Scenery", FileIO.SearchOption.SearchAllSubDirectories, "BCARTERIAL1.BGL").Count > 0)
+            bInstalled_EVI = bAddonScenery AndAlso (My.Computer.FileSystem.GetFiles(tbPath_FS.Text & "\Addon Scenery", FileIO.SearchOption.SearchAllSubDirectories, "EVI04_VTP.bgl").Count > 0)
         Else
             bInstalled_UT_FSX = (GetRegItem("Ultimate Terrain X - Canada", "", False, True) <> "")
             bInstalled_ORBX_PNW = My.Computer.FileSystem.DirectoryExists(tbPath_FS.Text & "\ORBX\FTX_NA")
