@@ -68,9 +68,8 @@ Module Utilities
                 sFileType = ""
                 If sFileName IsNot Nothing Then sFileName = sFName
             End If
-        Else
-            sFileType = ""
-            If sFileName IsNot Nothing Then sFileName = sFName
+        ElseIf sFileName IsNot Nothing Then
+            sFileName = sFName
         End If
     End Sub
 
