@@ -393,7 +393,7 @@ Public Class InstallerTests
     Public Sub SceneryLibrary_AddsNumberedEntries_FindsThemRelativeToTheSim_AndDeletesThem()
         Open()
         Choose(form.rbFSX, form.rbNew)
-        Dim Library = Function(sLocal As String, bCreate As Boolean, bDelete As Boolean) CInt(Invoke(form, "SceneryLibrary", sLocal, bCreate, "Title " & GetLastPathElementOf(sLocal), bDelete, True))
+        Dim Library = Function(sLocal As String, bCreate As Boolean, bDelete As Boolean) CInt(Invoke(form, "SceneryLibrary", sLocal, bCreate, "Title " & form.GetLastPathElement(sLocal), bDelete, True))
         Dim sA As String = sSim & "\Addon Scenery\A"
         Assert.Equal(0, Library(sA, False, False))
         Assert.Equal(1, Library(sA, True, False))
@@ -412,10 +412,6 @@ Public Class InstallerTests
         Assert.Equal(1, Library(sA, True, False))
         Assert.Contains("Title=Title A", SceneryCfg())
     End Sub
-
-    Private Shared Function GetLastPathElementOf(ByVal sPath As String) As String
-        Return sPath.Substring(sPath.LastIndexOf("\") + 1)
-    End Function
 
     <Fact>
     Public Sub MoveFolder_MovesEachSubfolderUnderItsOwnName()
